@@ -1,8 +1,6 @@
-Imports S_monitor_v1._0
-
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
-' Each test drives the real Form on a thread of its own, with a settings folder of its own, and
+' Each test drives the real Form on the one UI thread, with a settings folder of its own, and
 ' with the sensor stand-in (stubs/Sensor) on /dev/ttyUSB0 where it needs a sensor. The README's
 ' test command runs them through stubs/run under Xvfb.
 Public Class Jobs
@@ -13,6 +11,7 @@ Public Class Jobs
 
     Public Sub New()
         Environment.SetEnvironmentVariable("XDG_DATA_HOME", Home)
+        ' The program makes one Form in a fresh process, where no other protocol is chosen yet.
         Communication.AdamProtocol = False
         Communication.ModbusProtocol = False
     End Sub
