@@ -187,6 +187,8 @@ Public Class Jobs
 
     <Fact>
     Public Sub CloseDuringASearchWaitsForTheSearch()
+        ' A sensor that does not speak Evnoren holds each search for OpenCOM's 50 ms wait.
+        StartSensor("adam 1 5")
         OnUiThread(Sub()
                        Dim F As Form = Open()
                        Assert.True(WaitFor(Function() F.BackgroundWorker.IsBusy, Pause:=0))
