@@ -252,7 +252,7 @@ Public Class Jobs
         Start.UseShellExecute = False
         Start.RedirectStandardInput = True
         Sensor = Process.Start(Start)
-        Assert.True(WaitFor(Function() IO.File.Exists("/dev/ttyUSB0")))
+        Assert.True(Threading.SpinWait.SpinUntil(Function() IO.File.Exists("/dev/ttyUSB0"), 10000))
     End Sub
 
     Private Sub StopSensor()

@@ -98,7 +98,8 @@ Module Sensor
         ' R3D the second.
         Dim Padded As String = Unit.PadRight(8)
         Select Case Request
-            Case ">**I" : Return "SE7" & "0100" & vbCr
+            ' "S", a letter, the model digit (above 6, so OpenCOM reads the unit), a firmware number.
+            Case ">**I" : Return "SE70100" & vbCr
             Case ">**R3E" : Return "#" & HexText(Padded.Substring(0, 4))
             Case ">**R3D" : Return "#" & HexText(Padded.Substring(4, 4))
             Case ">**M"
