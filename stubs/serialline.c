@@ -1,7 +1,7 @@
 /* Stand-in for a serial line, loaded with LD_PRELOAD by stubs/run over the sensor stand-in's
  * pseudo-terminal. A pseudo-terminal has no modem lines and drops the parity bits of its
- * settings, so Mono's SerialPort.Open fails when it sets RTS, and again when it reads back
- * even or odd parity. The modem-line requests that the terminal refuses with ENOTTY are
+ * settings, so Mono's SerialPort.Open fails when it sets RTS, and again when it sets even or
+ * odd parity (the C library reads the parity back and refuses). The modem-line requests that the terminal refuses with ENOTTY are
  * answered as done, and the parity bits that the terminal dropped are kept here and shown
  * again when the settings are read; every other call goes on to the C library. */
 #define _GNU_SOURCE

@@ -74,10 +74,9 @@ Module Sensor
                 Threading.Thread.Sleep(10)
                 Continue Do
             End If
-            Dim Reply() As Byte = Nothing
             If Protocol = "modbus" Then
                 ' An RTU frame comes in one write, so each read is taken as one frame.
-                Reply = ModbusReply(Buffer.Take(Count).ToArray())
+                Dim Reply() As Byte = ModbusReply(Buffer.Take(Count).ToArray())
                 If Reply IsNot Nothing Then write(Master, Reply, New IntPtr(Reply.Length))
                 Continue Do
             End If
