@@ -312,7 +312,8 @@ Public Class Form
                         Next
                         Communication.EvnorenUnit = Text.Trim
                     End If
-                    COMx.Text = port
+                    ' OpenCOM runs on the search's thread, so the label is set on the form's thread.
+                    Invoke(New MethodInvoker(Sub() COMx.Text = port))
                     IsPortOpenByValue = True
                     Exit For
 
@@ -335,7 +336,7 @@ Public Class Form
                     If SerialPort.BytesToRead <> IIf(Communication.AdamChecksum, 12, 10) Then Continue For
                     Response = SerialPort.ReadExisting()
                     If Response(3) <> "S" Then Continue For
-                    COMx.Text = port
+                    Invoke(New MethodInvoker(Sub() COMx.Text = port))
                     IsPortOpenByValue = True
                     Exit For
 
@@ -416,7 +417,7 @@ Public Class Form
                         Case 11 : Communication.EvnorenUnit = "torr"
                         Case Else : Communication.EvnorenUnit = ""
                     End Select
-                    COMx.Text = port
+                    Invoke(New MethodInvoker(Sub() COMx.Text = port))
                     IsPortOpenByValue = True
                     Exit For
                 End If
