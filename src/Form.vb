@@ -264,9 +264,9 @@ Public Class Form
 #Region "COMFunctions"
 
     Private Function OpenCOM() As Boolean
-        Dim IsPortOpenByValue As Boolean = False
+        Dim SensorFound As Boolean = False
         Dim Response As String = ""
-        Dim Text As String = ""
+        Dim UnitText As String = ""
 
         Dim i As Integer
         For Each port As String In My.Computer.Ports.SerialPortNames
@@ -304,17 +304,17 @@ Public Class Form
                         If SerialPort.BytesToRead <> 9 Then Continue For
                         Response = Response & SerialPort.ReadExisting().Replace("#", "")
 
-                        Text = ""
+                        UnitText = ""
                         ' Each pair of hex digits becomes one character, so "6B5061" decodes to
                         ' "kPa".
                         For i = 0 To Response.Length - 1 Step 2
-                            Text = Text + Convert.ToChar(Convert.ToUInt32(Response.Substring(i, 2), 16)).ToString()
+                            UnitText = UnitText + Convert.ToChar(Convert.ToUInt32(Response.Substring(i, 2), 16)).ToString()
                         Next
-                        Communication.EvnorenUnit = Text.Trim
+                        Communication.EvnorenUnit = UnitText.Trim
                     End If
                     ' OpenCOM runs on the search's thread, so the label is set on the form's thread.
                     Invoke(New MethodInvoker(Sub() COMx.Text = port))
-                    IsPortOpenByValue = True
+                    SensorFound = True
                     Exit For
 
                 ElseIf Communication.AdamProtocol Then
@@ -337,7 +337,7 @@ Public Class Form
                     Response = SerialPort.ReadExisting()
                     If Response(3) <> "S" Then Continue For
                     Invoke(New MethodInvoker(Sub() COMx.Text = port))
-                    IsPortOpenByValue = True
+                    SensorFound = True
                     Exit For
 
                 ElseIf Communication.ModbusProtocol Then
@@ -418,14 +418,14 @@ Public Class Form
                         Case Else : Communication.EvnorenUnit = ""
                     End Select
                     Invoke(New MethodInvoker(Sub() COMx.Text = port))
-                    IsPortOpenByValue = True
+                    SensorFound = True
                     Exit For
                 End If
             Catch ex As Exception
 
             End Try
         Next port
-        Return IsPortOpenByValue
+        Return SensorFound
     End Function
 
     Private Function ReadCOM(ByRef Value As String) As Boolean
