@@ -432,7 +432,7 @@ Public Class Form
 
         Dim Counter As Integer = 0
         Dim Delay As Integer = 2
-        Dim xxx As String = ""
+        Dim ChecksumHex As String = ""
 
         Try
             ' False here (closed port, timeout, wrong length, bad CRC or an exception) makes
@@ -457,11 +457,11 @@ Public Class Form
                 If Communication.AdamChecksum Then
                     ' The same checksum as in OpenCOM, over "#" (35) and the address only. Address
                     ' "01" gives 35+48+49 = 132, sent as "84".
-                    xxx = Hex((35 + Asc(Communication.AdamHexAddress(0)) + Asc(Communication.AdamHexAddress(1))) Mod 256)
-                    If xxx.Length < 2 Then xxx = "0" & xxx
+                    ChecksumHex = Hex((35 + Asc(Communication.AdamHexAddress(0)) + Asc(Communication.AdamHexAddress(1))) Mod 256)
+                    If ChecksumHex.Length < 2 Then ChecksumHex = "0" & ChecksumHex
                 End If
                 Counter = 0
-                SerialPort.WriteLine("#" & Communication.AdamHexAddress & xxx & Chr(13))
+                SerialPort.WriteLine("#" & Communication.AdamHexAddress & ChecksumHex & Chr(13))
                 Do
                     Counter = Counter + Delay
                     Communication.Wait(Delay)
