@@ -734,10 +734,10 @@ Public Class Form
         If Height >= Me.MinimumSize.Height Then Me.Height = Height
 
         ModbusBaudRate.SelectedIndex = Convert.ToInt32(FSettings.ReadLine())
-        Height = Convert.ToInt32(FSettings.ReadLine())
+        Dim Address As Integer = Convert.ToInt32(FSettings.ReadLine())
         ' ModbusAddress has a minimum of 1, and setting a NumericUpDown below its minimum throws.
-        If Height = 0 Then Height = 1
-        ModbusAddress.Value = Height
+        If Address = 0 Then Address = 1
+        ModbusAddress.Value = Address
         ModbusParity.SelectedIndex = Convert.ToInt32(FSettings.ReadLine())
 
         FSettings.Close()
