@@ -190,17 +190,17 @@ Public Class Form
     End Sub
 
     Private Sub ModbusParity_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ModbusParity.SelectedIndexChanged
-        ' The values are System.IO.Ports.Parity values (None = 0, Odd = 1, Even = 2). OpenCOM uses
-        ' two stop bits only when ModbusStopBits is 2, so "None" is paired with 2 stop bits.
+        ' The list reads None, Even, Odd. OpenCOM uses two stop bits only when ModbusStopBits is 2,
+        ' so "None" is paired with 2 stop bits.
         If ModbusParity.SelectedIndex = 0 Then
             Communication.ModbusStopBits = 2
-            Communication.ModbusParity = 0
+            Communication.ModbusParity = IO.Ports.Parity.None
         ElseIf ModbusParity.SelectedIndex = 1 Then
             Communication.ModbusStopBits = 0
-            Communication.ModbusParity = 2
+            Communication.ModbusParity = IO.Ports.Parity.Even
         ElseIf ModbusParity.SelectedIndex = 2 Then
             Communication.ModbusStopBits = 0
-            Communication.ModbusParity = 1
+            Communication.ModbusParity = IO.Ports.Parity.Odd
         End If
         Communication.AdamChecksum = IIf(AdamChecksum.SelectedIndex = 0, False, True)
     End Sub
