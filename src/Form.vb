@@ -331,7 +331,7 @@ Public Class Form
                         Response = Hex((36 + Asc(Communication.AdamHexAddress(0)) + Asc(Communication.AdamHexAddress(1)) + 70) Mod 256)
                         If Response.Length < 2 Then Response = "0" & Response
                     End If
-                    SerialPort.WriteLine("$" & Communication.AdamHexAddress & "F" & Response & Chr(13))
+                    SerialPort.WriteLine("$" & Communication.AdamHexAddress & "F" & Response & vbCr)
                     Communication.Wait(50)
                     If SerialPort.BytesToRead <> IIf(Communication.AdamChecksum, 12, 10) Then Continue For
                     Response = SerialPort.ReadExisting()
@@ -461,7 +461,7 @@ Public Class Form
                     If ChecksumHex.Length < 2 Then ChecksumHex = "0" & ChecksumHex
                 End If
                 Counter = 0
-                SerialPort.WriteLine("#" & Communication.AdamHexAddress & ChecksumHex & Chr(13))
+                SerialPort.WriteLine("#" & Communication.AdamHexAddress & ChecksumHex & vbCr)
                 Do
                     Counter = Counter + Delay
                     Communication.Wait(Delay)
