@@ -614,7 +614,7 @@ Public Class Form
                     Communication.Connected = True
                 Else
                     CloseCOM()
-                END If
+                End If
             End If
         Catch ex As Exception
         End Try
