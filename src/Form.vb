@@ -222,7 +222,7 @@ Public Class Form
 #End Region
 
     Private Sub Timer_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer.Tick
-        Dim Value As String = ""
+        Dim Reply As String = ""
 
         ' The timer is stopped while a read or search is in progress so ticks cannot overlap.
         ' Every path restarts it, except a search, which is restarted by RunWorkerCompleted.
@@ -232,8 +232,8 @@ Public Class Form
             BackgroundWorker.RunWorkerAsync()
 
         ElseIf Communication.TypeOfConnection = True Then
-            If Communication.ReadUSB(Value) = True Then
-                ShowValue(Value)
+            If Communication.ReadUSB(Reply) = True Then
+                ShowValue(Reply)
                 Timer.Start()
             Else
                 Communication.CloseUSB()
@@ -245,8 +245,8 @@ Public Class Form
             End If
 
         Else
-            If ReadCOM(Value) = True Then
-                ShowValue(Value)
+            If ReadCOM(Reply) = True Then
+                ShowValue(Reply)
                 Timer.Start()
 
             Else
@@ -428,7 +428,7 @@ Public Class Form
         Return SensorFound
     End Function
 
-    Private Function ReadCOM(ByRef Value As String) As Boolean
+    Private Function ReadCOM(ByRef Reply As String) As Boolean
 
         Dim Counter As Integer = 0
         Dim Delay As Integer = 2
@@ -450,7 +450,7 @@ Public Class Form
                     Communication.Wait(Delay)
                 Loop Until (SerialPort.BytesToRead = 9) Or (Counter > 50)
                 If SerialPort.BytesToRead <> 9 Then Return False
-                Value = SerialPort.ReadExisting()
+                Reply = SerialPort.ReadExisting()
                 Return True
 
             ElseIf Communication.AdamProtocol Then
@@ -467,7 +467,7 @@ Public Class Form
                     Communication.Wait(Delay)
                 Loop Until (SerialPort.BytesToRead = IIf(Communication.AdamChecksum, 11, 9)) Or (Counter > 50)
                 If SerialPort.BytesToRead <> IIf(Communication.AdamChecksum, 11, 9) Then Return False
-                Value = SerialPort.ReadExisting()
+                Reply = SerialPort.ReadExisting()
                 Return True
 
             ElseIf Communication.ModbusProtocol Then
@@ -501,7 +501,7 @@ Public Class Form
                 Checksum = Communication.ModbusCRC(ModbusRX)
                 If Checksum <> (ModbusRX(7) + ModbusRX(8) * &H100) Then Return False
 
-                Value = Hex(ModbusRX(3) * 2 ^ 24 + ModbusRX(4) * 2 ^ 16 + ModbusRX(5) * 2 ^ 8 + ModbusRX(6))
+                Reply = Hex(ModbusRX(3) * 2 ^ 24 + ModbusRX(4) * 2 ^ 16 + ModbusRX(5) * 2 ^ 8 + ModbusRX(6))
                 Return True
             End If
         Catch
@@ -542,38 +542,38 @@ Public Class Form
         COMx.Visible = False
     End Sub
 
-    Private Sub ShowValue(ByVal X As String)
-        Dim Y As Double
+    Private Sub ShowValue(ByVal Reply As String)
+        Dim Pressure As Double
         Dim str As String = ""
 
         If Communication.EvnorenProtocol Then
             ' Character 1 is the sign ("0" means positive) and the next six hex digits carry 8
             ' fraction bits. "000A80" = 2688, and 2688 / 256 = 10.5.
-            Y = IIf(X(1) = "0", 1, -1) * Convert.ToInt32(X.Substring(2, 6), 16) / 256
+            Pressure = IIf(Reply(1) = "0", 1, -1) * Convert.ToInt32(Reply.Substring(2, 6), 16) / 256
             ' The leading spaces keep the width fixed: one space for 100 to 999, two for 10 to 99,
             ' three below 10.
-            If Y < 10 Then str += " "
-            If Y < 100 Then str += " "
-            If Y < 1000 Then str += " "
-            Value.Text = str & Math.Round(Y, 2).ToString("f2", CultureInfo.InvariantCulture())
+            If Pressure < 10 Then str += " "
+            If Pressure < 100 Then str += " "
+            If Pressure < 1000 Then str += " "
+            Value.Text = str & Math.Round(Pressure, 2).ToString("f2", CultureInfo.InvariantCulture())
 
         ElseIf Communication.AdamProtocol Then
-            str = X.Substring(2, 6)
+            str = Reply.Substring(2, 6)
             ' Leading zeros are stripped and a bare fraction gets a leading 0, so "000.25" shows
             ' as "0.25".
             While str(0) = "0" : str = str.Substring(1, str.Length - 1) : End While
             If str(0) = "." Then str = "0" & str
-            If X(1) = "-" Then str = "-" & str
+            If Reply(1) = "-" Then str = "-" & str
             Value.Text = str
 
         ElseIf Communication.ModbusProtocol Then
             ' The four bytes are a fixed-point value with 16 fraction bits. Bytes 00 0A 80 00 give
             ' "A8000" = 688128, and 688128 / 65536 = 10.5.
-            Y = Convert.ToInt32(X, 16) / (2 ^ 16)
-            If Y < 10 Then str += " "
-            If Y < 100 Then str += " "
-            If Y < 1000 Then str += " "
-            Value.Text = str & Math.Round(Y, 2).ToString("f2", CultureInfo.InvariantCulture())
+            Pressure = Convert.ToInt32(Reply, 16) / (2 ^ 16)
+            If Pressure < 10 Then str += " "
+            If Pressure < 100 Then str += " "
+            If Pressure < 1000 Then str += " "
+            Value.Text = str & Math.Round(Pressure, 2).ToString("f2", CultureInfo.InvariantCulture())
         End If
 
         ' The unit is shown only for Evnoren and Modbus, because the ADAM reply has no unit.
