@@ -323,15 +323,15 @@ Public Class Form
                     SerialPort.Parity = IO.Ports.Parity.None
                     SerialPort.StopBits = IO.Ports.StopBits.One
 
-                    Response = ""
+                    Dim ChecksumHex As String = ""
                     If Communication.AdamChecksum Then
                         ' The ADAM checksum is the sum of the ASCII codes of every character
                         ' before it, modulo 256, as two upper-case hex digits. "$" is 36 and "F"
                         ' is 70, so address "01" gives 36+48+49+70 = 203, sent as "CB".
-                        Response = Hex((36 + Asc(Communication.AdamHexAddress(0)) + Asc(Communication.AdamHexAddress(1)) + 70) Mod 256)
-                        If Response.Length < 2 Then Response = "0" & Response
+                        ChecksumHex = Hex((36 + Asc(Communication.AdamHexAddress(0)) + Asc(Communication.AdamHexAddress(1)) + 70) Mod 256)
+                        If ChecksumHex.Length < 2 Then ChecksumHex = "0" & ChecksumHex
                     End If
-                    SerialPort.WriteLine("$" & Communication.AdamHexAddress & "F" & Response & vbCr)
+                    SerialPort.WriteLine("$" & Communication.AdamHexAddress & "F" & ChecksumHex & vbCr)
                     Communication.Wait(50)
                     If SerialPort.BytesToRead <> IIf(Communication.AdamChecksum, 12, 10) Then Continue For
                     Response = SerialPort.ReadExisting()
